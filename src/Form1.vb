@@ -52,6 +52,7 @@ Public Class Form1
             End
         End If
         zoom = 50
+        g_seihin = 2
         Panel1.Top = 20
         Panel1.Width = Me.Width - 8
         Panel1.Height = Me.Height / 2 - 30
@@ -572,6 +573,7 @@ ERRORLABEL:
                 selfile = kmitem(kno).selfile
 
                 FileOpen(2, selfile, OpenMode.Input)
+                combo1(kno).Items.Clear()
                 Do While Not EOF(2)
                     a = LineInput(2)
 
@@ -737,7 +739,7 @@ ERRORLABEL:
         reti = bmp2grp(bmpfile, grpfile)
         reti = ocornercut(grpfile, cimfile, 0, 0, form_no, 0, 0, bxy(0))
 
-        reti = recmain(10066329, cimfile, 29, 1, 0)
+        reti = recmain(10066329, cimfile, form_no, 1, 0)
         If reti = 0 Then
             read_mk3text(txtfile)
         End If
@@ -824,15 +826,16 @@ ERRORLABEL:
         save_alldone = 1
 
     End Sub
-    Private Sub draw_entry_rect()
+    Private Sub draw_entry_rect(Optional ByVal pg As Graphics = Nothing)
         Dim i
         Dim x0, y0, x1, y1 As Int32
         Dim w, h As Int32
-        Dim g As System.Drawing.Graphics = PictureBox1.CreateGraphics()
+        Dim g As System.Drawing.Graphics = If(pg, PictureBox1.CreateGraphics())
         Dim pen As System.Drawing.Pen = New System.Drawing.Pen(Color.Red, 1)
 
         On Error GoTo ERRORLABEL
         If g_kn = 0 Then
+            draw_entry = 0
             MsgBox("項目数が設定されていません。パラメータファイルを確認してください")
             Exit Sub
         End If
@@ -876,7 +879,7 @@ ERRORLABEL:
         Dim bm2 As New Bitmap(CType(PictureBox1.Image, Image).Width, CType(PictureBox1.Image, Image).Height)
 
         pen.Dispose()
-        g.Dispose()
+        If pg Is Nothing Then g.Dispose()
         Exit Sub
 ERRORLABEL:
         MsgBox(Err.Description)
@@ -889,7 +892,7 @@ ERRORLABEL:
 
     Private Sub PictureBox1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         If draw_entry = 1 Then
-            draw_entry_rect()
+            draw_entry_rect(e.Graphics)
         End If
 
     End Sub

@@ -47,9 +47,7 @@ Public Class Form2
         prm_read_done = 0
         rotate_180cnt = 0
         draw_entry = 0
-        fname = File1.Path + "\" + File1.FileName
-        ' Uppercasing makes the ".BMP" and ".TIF" checks below case-blind.
-        fname = UCase(fname)
+        fname = IO.Path.Combine(File1.Path, File1.FileName)
 
         'イメージタイプを選択
         img_type = 1
