@@ -31,6 +31,8 @@ Public Class JobTests
                 Form2.Dir1.Path = Folder
                 Assert.Contains("open.bmp", Form2.File1.Items.Cast(Of String)())
             End Sub)
+        ' Opened twice: the second load reads the combo's list afresh.
+        Run(Sub() Pick("open.bmp", "1"))
         Run(Sub() Pick("open.bmp", "1"))
         Run(Sub()
                 Assert.False(Form2.Visible)
@@ -48,8 +50,8 @@ Public Class JobTests
     <Fact>
     Public Sub OpenFormImageNeedsAFormNumberFrom0To99()
         Run(Sub() DrawForm("number.bmp"))
-        Assert.Equal("帳票種別番号を指定してください", MessageOf(Sub() Pick("number.bmp", "")))
-        Assert.Equal("帳票種別番号は１から９９の範囲で指定してください", MessageOf(Sub() Pick("number.bmp", "100")))
+        Assert.Equal({"帳票種別番号を指定してください"}, MessagesOf(Sub() Pick("number.bmp", "")))
+        Assert.Equal({"帳票種別番号は１から９９の範囲で指定してください"}, MessagesOf(Sub() Pick("number.bmp", "100")))
         Run(Sub() Assert.True(Form2.Visible))
     End Sub
 
@@ -78,7 +80,7 @@ Public Class JobTests
     <Fact>
     Public Sub Rotate180TurnsImageAndItsFile()
         Run(Sub() Form1.PictureBox1.Image = Nothing)
-        Assert.Equal("帳票イメージが選択されていません", MessageOf(Sub() Form1.mnuRotate180.PerformClick()))
+        Assert.Equal({"帳票イメージが選択されていません"}, MessagesOf(Sub() Form1.mnuRotate180.PerformClick()))
         OpenForm("rotate.bmp", "1")
         Run(Sub()
                 Form1.size50.PerformClick()
@@ -125,7 +127,12 @@ Public Class JobTests
     <Fact>
     Public Sub RecognitionRangesDrawnAtZoomAndKeptOnRepaint()
         Run(Sub() Module1.g_kn = 0)
-        Assert.Equal("項目数が設定されていません。パラメータファイルを確認してください", MessageOf(Sub() Form1.mnuRectDis.PerformClick()))
+        ' The message shows once: a repaint does not bring it back.
+        Dim showRanges As Action = Sub()
+                                       Form1.mnuRectDis.PerformClick()
+                                       Form1.PictureBox1.Refresh()
+                                   End Sub
+        Assert.Equal({"項目数が設定されていません。パラメータファイルを確認してください"}, MessagesOf(showRanges))
         OpenForm("ranges.bmp")
         Run(Sub()
                 Form1.mnuRectDis.PerformClick()
@@ -151,7 +158,7 @@ Public Class JobTests
     <Fact>
     Public Sub OcrAllFillsEntryBoxes()
         Run(Sub() Module1.prm_read_done = 0)
-        Assert.Equal("OCR対象帳票が選択されていないか、定義ファイルの読み込みができていないのでOCR実行できません", MessageOf(Sub() Form1.mnuDoOcrAll.PerformClick()))
+        Assert.Equal({"OCR対象帳票が選択されていないか、定義ファイルの読み込みができていないのでOCR実行できません"}, MessagesOf(Sub() Form1.mnuDoOcrAll.PerformClick()))
         OpenForm("ocr.bmp", "123456", "7890", "20")
         Run(Sub()
                 Form1.mnuDoOcrAll.PerformClick()
@@ -162,7 +169,7 @@ Public Class JobTests
     <Fact>
     Public Sub SaveEntryResultsWritesCsvAndFxt()
         OpenForm("save.bmp")
-        Assert.Equal("認識結果のテキストが入力されていません。入力してから保存をやりなおしてください", MessageOf(Sub() Form1.mnuSaveEntryText.PerformClick()))
+        Assert.Equal({"認識結果のテキストが入力されていません。入力してから保存をやりなおしてください"}, MessagesOf(Sub() Form1.mnuSaveEntryText.PerformClick()))
         Run(Sub()
                 Form1.text1(1).Text = "123"
                 Form1.text1(2).Text = "4500"

@@ -21,7 +21,7 @@ Module Ui
         End Get
     End Property
 
-    ' Runs the action on the UI thread. The first call makes a fresh working folder with the
+    ' Runs the action on the UI thread, for a minute at most. The first call makes a fresh working folder with the
     ' shipped form definition and shows the main window there.
     Sub Run(action As Action)
         If host Is Nothing Then
@@ -40,7 +40,9 @@ Module Ui
             thread.Start()
             ready.WaitOne()
         End If
-        host.Invoke(action)
+        Dim result = host.BeginInvoke(action)
+        Assert.True(result.AsyncWaitHandle.WaitOne(60000), "the program did not answer within a minute")
+        host.EndInvoke(result)
     End Sub
 
     ' A new working folder holding ocr001.prm and its list file, as a user sets one up.
@@ -53,13 +55,16 @@ Module Ui
         Return path
     End Function
 
-    ' Runs the action on the UI thread and gives the text of the first message box that it
-    ' shows, or Nothing; every message box is closed as soon as it shows.
-    Function MessageOf(action As Action) As String
-        Dim text As String = Nothing
+    ' Runs the action on the UI thread and gives the texts of the message boxes that it shows;
+    ' each is closed as soon as it shows.
+    Function MessagesOf(action As Action) As String()
+        Dim texts As New List(Of String)
         Run(Sub()
                 Dim closer As New Windows.Forms.Timer With {.Interval = 50}
-                AddHandler closer.Tick, Sub() text = If(text, CloseMessageBox())
+                AddHandler closer.Tick, Sub()
+                                            Dim text = CloseMessageBox()
+                                            If text IsNot Nothing Then texts.Add(text)
+                                        End Sub
                 closer.Start()
                 Try
                     action()
@@ -67,7 +72,7 @@ Module Ui
                     closer.Dispose()
                 End Try
             End Sub)
-        Return text
+        Return texts.ToArray()
     End Function
 
     ' Closes an open message box and gives its text, or Nothing where none is open.
