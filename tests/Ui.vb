@@ -21,8 +21,8 @@ Module Ui
         End Get
     End Property
 
-    ' Runs the action on the UI thread, for a minute at most. The first call makes a fresh working folder with the
-    ' shipped form definition and shows the main window there.
+    ' Runs the action on the UI thread, for a minute at most. The first call makes a fresh
+    ' working folder with the shipped form definition and shows the main window there.
     Sub Run(action As Action)
         If host Is Nothing Then
             Folder = FreshFolder()
@@ -87,8 +87,8 @@ Module Ui
     End Function
 
     ' Draws an 800x600 form image into the working folder with each text inside the range of
-    ' its row of ocr001.prm (番号, 金額, 区分) and gives its file name.
-    Function DrawForm(name As String, ParamArray texts As String()) As String
+    ' its row of ocr001.prm (番号, 金額, 区分).
+    Sub DrawForm(name As String, ParamArray texts As String())
         Using bmp As New Bitmap(800, 600, Imaging.PixelFormat.Format24bppRgb), g = Graphics.FromImage(bmp), font As New Font("DejaVu Sans", 36, GraphicsUnit.Pixel)
             g.Clear(Color.White)
             For i = 0 To texts.Length - 1
@@ -96,8 +96,7 @@ Module Ui
             Next
             bmp.Save(IO.Path.Combine(Folder, name), Imaging.ImageFormat.Bmp)
         End Using
-        Return name
-    End Function
+    End Sub
 
     ' Picks the image as a user does: 帳票イメージを開く, the form-type number, the folder, the
     ' file. Runs on the UI thread.
