@@ -181,7 +181,7 @@ Public Class Form1
 
         g_txtindex = Val(nm.substring(sender.name.length - 3, 3))
         mode = kmitem(g_txtindex).mode
-        If mode = 1 Or mode = 2 Or mode = 3 Or mode = 4 Or mode = 50 Or mode = 52 Or mode = 56 Or mode = 64 Then
+        If mode = 1 Or mode = 2 Or mode = 3 Or mode = 4 Or mode = 50 Or mode = 54 Or mode = 56 Or mode = 64 Then
             mdm = htk(mode)
             stsb03.Text = "項目No:" & g_txtindex & " " & "項目名:" & kmitem(g_txtindex).kname & " " & "文字属性:" & mdm
         End If
@@ -305,6 +305,7 @@ Public Class Form1
         FileClose(1)
         Exit Function
 ERRORLABEL:
+        FileClose(1)
         MsgBox("帳票定義パラメータファイル" & prm & " を開けませんでした。ファイルの存在を確認してください")
 
     End Function
@@ -546,6 +547,10 @@ ERRORLABEL:
             i = 1
             pos = InStr(a, " ")
             lbitem(kns).kr = Val(Mid(a, i, pos - i))
+            a = LTrim(Mid(a, pos, Len(a)))
+            i = 1
+            pos = InStr(a, " ")
+            lbitem(kns).kc = Val(Mid(a, i, pos - i))
             If lbitem(kns).kr <> 0 Then
 
                 label1(kns).Top = lbitem(kns).kr * 26 + tyoffset
@@ -553,10 +558,6 @@ ERRORLABEL:
                 label1(kns).Text = lbitem(kns).kname
                 label1(kns).Width = Len(label1(kns).Text) * 15
             End If
-            a = LTrim(Mid(a, pos, Len(a)))
-            i = 1
-            pos = InStr(a, " ")
-            lbitem(kns).kc = Val(Mid(a, i, pos - i))
             kns = kns + 1
         Loop
 
@@ -641,7 +642,7 @@ ERRORLABEL:
         Next i
         Exit Sub
 ERRORLABEL:
-
+        MsgBox(Err.Description)
     End Sub
 
     Private Sub Panel2_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel2.Paint
@@ -672,6 +673,7 @@ ERRORLABEL:
 
         Dim bm As Bitmap = CType(Pbmain.Image, Bitmap)
         Dim pxi As Image = Pbmain.Image
+        If pxi Is Nothing Then Exit Sub
         Dim chg_w As Int32
         Dim chg_h As Int32
 
@@ -682,8 +684,11 @@ ERRORLABEL:
         Dim bm2 As New Bitmap(chg_w, chg_h)
         Dim g As Graphics = Graphics.FromImage(bm2)
         g.DrawImage(pxi, New Rectangle(0, 0, chg_w, chg_h))
+        g.Dispose()
 
+        Dim old As Image = PictureBox1.Image
         PictureBox1.Image = bm2
+        If old IsNot pxi Then old.Dispose()
 
         PictureBox1.Refresh()
     End Sub
@@ -695,7 +700,7 @@ ERRORLABEL:
         Dim bufx As String
         plst = 3
         FileOpen(1, txtfile, OpenMode.Input) ' Open file for input.
-        chs = LineInput(1) ' Read line into variable.
+        If Not EOF(1) Then chs = LineInput(1) ' Read line into variable.
         FileClose(1)
 
         For a = 1 To nitems
@@ -747,7 +752,7 @@ ERRORLABEL:
     End Sub
 
     Private Sub mnuSaveEntryText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSaveEntryText.Click
-        On Error Resume Next
+        On Error GoTo ERRORLABEL
         Dim ii As Int32
         Dim cnts As Int32
         cnts = 0
@@ -779,7 +784,7 @@ ERRORLABEL:
 
         For i = 1 To nitems
             mode = kmitem(i).mode
-            If mode >= 1 And mode <= 11 Or mode = 50 Or mode = 54 Then
+            If mode >= 1 And mode <= 11 Or mode = 50 Or mode = 54 Or mode = 56 Then
                 dx0 = kmitem(i).dx0
                 dy0 = kmitem(i).dy0
                 dx1 = kmitem(i).dx1
@@ -824,7 +829,10 @@ ERRORLABEL:
         FileClose(2)
 
         save_alldone = 1
-
+        Exit Sub
+ERRORLABEL:
+        FileClose(1, 2)
+        MsgBox(Err.Description)
     End Sub
     Private Sub draw_entry_rect(Optional ByVal pg As Graphics = Nothing)
         Dim i
@@ -836,6 +844,8 @@ ERRORLABEL:
         On Error GoTo ERRORLABEL
         If g_kn = 0 Then
             draw_entry = 0
+            pen.Dispose()
+            If pg Is Nothing Then g.Dispose()
             MsgBox("項目数が設定されていません。パラメータファイルを確認してください")
             Exit Sub
         End If
@@ -878,10 +888,14 @@ ERRORLABEL:
         Next i
         Dim bm2 As New Bitmap(CType(PictureBox1.Image, Image).Width, CType(PictureBox1.Image, Image).Height)
 
+        bm2.Dispose()
         pen.Dispose()
         If pg Is Nothing Then g.Dispose()
         Exit Sub
 ERRORLABEL:
+        draw_entry = 0
+        pen.Dispose()
+        If pg Is Nothing Then g.Dispose()
         MsgBox(Err.Description)
     End Sub
 

@@ -364,7 +364,7 @@ fexistserror:
         Dim inbuf, ans As String
         Dim sp As Short = 3
         FileOpen(1, txtfile, OpenMode.Input)
-        inbuf = LineInput(1)
+        If Not EOF(1) Then inbuf = LineInput(1)
         FileClose(1)
         For i = 1 To nitems
             If kmitem(i).mode < 64 Then

@@ -66,8 +66,14 @@ Public Class JobTests
 
     <Fact>
     Public Sub ZoomRedrawsImageAtThatSize()
+        ' A zoom chosen before any image is kept for the image opened next.
+        Run(Sub()
+                Form1.Pbmain.Image = Nothing
+                Form1.size50.PerformClick()
+            End Sub)
         OpenForm("zoom.bmp")
         Run(Sub()
+                Assert.Equal(New Size(400, 300), Form1.PictureBox1.Image.Size)
                 Form1.size100.PerformClick()
                 Assert.Equal(New Size(800, 600), Form1.PictureBox1.Image.Size)
                 Form1.size25.PerformClick()
@@ -143,7 +149,10 @@ Public Class JobTests
                 Assert.True(RedOnRepaint(50, 65))
                 Form1.mnuRecDisNo.PerformClick()
                 Assert.False(RedOnRepaint(50, 65))
+                Form1.PictureBox1.Image = Nothing
             End Sub)
+        ' A failure to draw is shown once too.
+        Assert.Single(MessagesOf(showRanges))
     End Sub
 
     ' Whether a repaint of the image box draws the point red.
@@ -174,8 +183,15 @@ Public Class JobTests
                 Form1.text1(1).Text = "123"
                 Form1.text1(2).Text = "4500"
                 Form1.combo1(3).Text = "20"
-                Form1.mnuSaveEntryText.PerformClick()
+                ' 金額 as printed JIS (mode 56) is written as well.
+                Module1.kmitem(2).mode = 56
             End Sub)
+        ' A save that cannot write its file says so, and closes what it opened.
+        Dim csv = IO.Path.Combine(Folder, "save.txtc")
+        IO.Directory.CreateDirectory(csv)
+        Assert.Single(MessagesOf(Sub() Form1.mnuSaveEntryText.PerformClick()))
+        IO.Directory.Delete(csv)
+        Assert.Empty(MessagesOf(Sub() Form1.mnuSaveEntryText.PerformClick()))
         Assert.Equal({"1,", "1,", "123,", "4500,", "20,", ""}, IO.File.ReadAllLines(IO.Path.Combine(Folder, "save.txtc")))
         Assert.Equal({"1", "123,", "4500,", "20,"}, IO.File.ReadAllLines(IO.Path.Combine(Folder, "tmp.fxt")))
     End Sub
