@@ -93,9 +93,6 @@ Public Class Form1
         Panel2.Controls.AddRange(combo1)
 
 
-        Dim sz As Integer
-        sz = Panel1.Controls.Count
-
         htk(1) = "手書き数字"
         htk(2) = "手書き大文字英字"
         htk(3) = "手書き英数字"
@@ -669,17 +666,13 @@ ERRORLABEL:
     End Sub
 
     Public Sub display_image(ByVal zm As Integer)
-        Dim pxf As Object
-
-        Dim bm As Bitmap = CType(Pbmain.Image, Bitmap)
         Dim pxi As Image = Pbmain.Image
         If pxi Is Nothing Then Exit Sub
         Dim chg_w As Int32
         Dim chg_h As Int32
 
-        pxf = pxi.PixelFormat
-        chg_w = bm.Width * zm / 100
-        chg_h = bm.Height * zm / 100
+        chg_w = pxi.Width * zm / 100
+        chg_h = pxi.Height * zm / 100
 
         Dim bm2 As New Bitmap(chg_w, chg_h)
         Dim g As Graphics = Graphics.FromImage(bm2)
@@ -886,7 +879,7 @@ ERRORLABEL:
             End If
 
         Next i
-        Dim bm2 As New Bitmap(CType(PictureBox1.Image, Image).Width, CType(PictureBox1.Image, Image).Height)
+        Dim bm2 As New Bitmap(PictureBox1.Image.Width, PictureBox1.Image.Height)
 
         bm2.Dispose()
         pen.Dispose()
